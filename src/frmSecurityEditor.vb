@@ -1,0 +1,43 @@
+Public Class frmSecurityEditor
+
+    ''' <summary>
+    ''' Role collection owned by the form, bound once to lstRoles when the form loads.
+    ''' </summary>
+    Private _Roles As New Security.Roles
+    Private _Users As New Security.Users
+
+    Private Sub frmSecurityEditor_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+        lstRoles.DataSource = _Roles
+
+    End Sub
+
+    Private Sub lstGroups_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstRoles.SelectedIndexChanged
+
+        ' When nothing is selected, for example because the role list is empty, lstUsers keeps its
+        ' previous data source.
+        If IsNothing(lstRoles.SelectedItem) = False Then
+            Dim Group As Security.Role = lstRoles.SelectedItem
+            ' Each selection change rebinds lstUsers, so it shows only the selected role's users.
+            lstUsers.DataSource = Group.Users
+        End If
+
+    End Sub
+
+    Private Sub btnOpenAssembly_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenAssembly.Click
+
+        Dim ofd As New OpenFileDialog
+
+        With ofd
+            ' Shows only .dll and .exe files, under a single "Assemblies" entry.
+            .Filter = "Assemblies|*.dll;*.exe"
+        End With
+
+        If ofd.ShowDialog = Windows.Forms.DialogResult.OK Then
+
+
+        End If
+
+    End Sub
+
+End Class
