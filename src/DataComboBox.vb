@@ -33,10 +33,11 @@ Public Class DataComboBox
         End Get
         Set(ByVal value As String)
             ' ValueMember is filled with the field, and DisplayMember with Description, only while
-            ' they are still empty. Values set before DataField are kept.
+            ' they are still empty. Values set before DataField are kept. DisplayMember goes first,
+            ' since ListControl copies a new ValueMember into an empty DisplayMember.
             Me._DataField = value
-            If Me.ValueMember = String.Empty Then Me.ValueMember = value
             If Me.DisplayMember = String.Empty Then Me.DisplayMember = "Description"
+            If Me.ValueMember = String.Empty Then Me.ValueMember = value
         End Set
     End Property
 
