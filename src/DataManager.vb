@@ -491,7 +491,7 @@ Public Class DataManager
                     'Property has at least one validaiton rule and should be scrutinized really close like.
                     For Each oDataValidationAttribute In oDataValidationAttributes
                         'Evaluate the current property value against the current DVA instance
-                        sValue = DataProperty.GetValue(DataObject, Nothing).ToString
+                        sValue = DataProperty.GetValue(DataObject, Nothing)?.ToString
 
                         If sValue Is Nothing Then
                             sValue = String.Empty
@@ -643,7 +643,7 @@ Public Class DataManager
                          e As ConvertEventArgs)
         'cast e.Value to your desired type
         If Not _IsUnavailableImage Then
-            If e.DesiredType Is GetType(System.Drawing.Image) Then
+            If e.DesiredType Is GetType(Byte()) Then
                 Try
                     Dim mstream As New MemoryStream()
                     Dim curimage As Image = CType(e.Value, Image)

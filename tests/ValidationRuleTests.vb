@@ -91,6 +91,11 @@ Public Class ValidationRuleTests
         Assert.True(Rule.IsValid("1/2/2020"))
         Assert.Equal("This field must be greater than 1/1/2020", Rule.MessageText)
 
+        Rule = New DateValidationAttribute(DateRule.DateLessThan, FromValue:="1/1/2020")
+        Assert.False(Rule.IsValid("1/1/2020"))
+        Assert.True(Rule.IsValid("12/31/2019"))
+        Assert.Equal("This field must be less than 1/1/2020", Rule.MessageText)
+
         Rule = New DateValidationAttribute(DateRule.DateBetween, FromValue:="1/1/2020", ToValue:="12/31/2020")
         Assert.True(Rule.IsValid("12/31/2020"))
         Assert.False(Rule.IsValid("1/1/2021"))

@@ -113,6 +113,15 @@ Namespace Attributes.Validation
 
             End If
 
+            ' The value must be strictly before FromValue, as DateGreaterThan is strictly after it.
+            If (_ValidationType And ValidationTypeEnum.DateLessThan) = ValidationTypeEnum.DateLessThan Then
+                MessageText = String.Format("This field must be less than {0}", _FromValue.ToShortDateString)
+                If FieldIsDate Then
+                    Return CDate(FieldValue) < FromValue
+                End If
+
+            End If
+
             ' Both bounds are inclusive: with 1/1/2020 and 12/31/2020, either end date passes.
             If (_ValidationType And ValidationTypeEnum.DateBetween) = ValidationTypeEnum.DateBetween Then
                 MessageText = String.Format("The range of values for this field are between {0} and {1}", _FromValue.ToShortDateString, _ToValue.ToShortDateString)
