@@ -134,7 +134,8 @@ Public Class SecurityManager
 
     ''' <summary>
     ''' Checks whether User may run the method that called CheckSecurity, identified from the call
-    ''' stack rather than passed in; on refusal it shows frmSecurityError modally and returns False.
+    ''' stack rather than passed in; on refusal it shows frmSecurityError modally, unless SupressError
+    ''' is True, and returns False.
     ''' </summary>
     Public Shared Function CheckSecurity(
                 ByVal User As String,
@@ -153,6 +154,8 @@ Public Class SecurityManager
         ' ModuleName.
         If CodeModules.HasPermissions(User, ModuleName, MethodName, ClassName) Then
             Return True
+        ElseIf SupressError Then
+            Return False
         Else
             ' Using disposes the error form once the modal dialog closes.
             Using frmSecErr As New frmSecurityError

@@ -66,6 +66,14 @@ Public Class frmException
   End Sub
 
   ''' <summary>
+  ''' Grants the routine shown for an access code, as frmSecurityError does; an application error
+  ''' has no class name, so the code is checked with an empty one.
+  ''' </summary>
+  Private Sub btnEnterAccessCode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEnterAccessCode.Click
+    frmSecurityError.EnterAccessCode(GetUserName(), txtModule.Text, txtRoutine.Text, String.Empty)
+  End Sub
+
+  ''' <summary>
   ''' Strips the domain from the Windows account name.
   ''' </summary>
   Private Function GetUserName() As String

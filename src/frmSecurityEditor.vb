@@ -1,13 +1,17 @@
 Public Class frmSecurityEditor
 
     ''' <summary>
-    ''' Role collection owned by the form, bound once to lstRoles when the form loads.
+    ''' The security manager's roles, bound once to lstRoles when the form loads.
     ''' </summary>
-    Private _Roles As New Security.Roles
+    Private _Roles As Security.Roles = SecurityManager.CodeModules.Roles
     Private _Users As New Security.Users
 
     Private Sub frmSecurityEditor_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
+        lstRoles.DisplayMember = "Name"
+        lstUsers.DisplayMember = "Name"
+        lstComponents.DisplayMember = "Name"
+        lstMethods.DisplayMember = "Name"
         lstRoles.DataSource = _Roles
 
     End Sub
@@ -34,10 +38,21 @@ Public Class frmSecurityEditor
         End With
 
         If ofd.ShowDialog = Windows.Forms.DialogResult.OK Then
-
-
+            lstComponents.DataSource = System.Reflection.Assembly.LoadFrom(ofd.FileName).GetTypes()
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Lists, by name, the methods that the selected type declares: public and non-public,
+    ''' instance and shared.
+    ''' </summary>
+    Private Sub lstComponents_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstComponents.SelectedIndexChanged
+        If IsNothing(lstComponents.SelectedItem) = False Then
+            Dim ComponentType As Type = lstComponents.SelectedItem
+            lstMethods.DataSource = ComponentType.GetMethods(Reflection.BindingFlags.DeclaredOnly Or Reflection.BindingFlags.Public Or _
+                Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static)
+        End If
     End Sub
 
 End Class

@@ -82,25 +82,31 @@ Public Class frmSecurityError
     End Sub
 
     Private Sub btnEnterAccessCode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEnterAccessCode.Click
+        With _SecurityException
+            EnterAccessCode(GetUserName(), .ModuleName, .RoutineName, .ClassName)
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Asks for an access code and grants it for the routine; frmException's button uses it too.
+    ''' </summary>
+    Friend Shared Sub EnterAccessCode(ByVal strUserName As String, ByVal ModuleName As String, ByVal RoutineName As String, ByVal ClassName As String)
         Dim strValidationCode As String = String.Empty
-        Dim strUserName As String = GetUserName()
 
         ' InputBox returns an empty string on Cancel, so cancelling and submitting nothing are
         ' both ignored by the length check.
         strValidationCode = InputBox("Enter validation code", "Validation Code")
 
         If strValidationCode.Length > 0 Then
-            With _SecurityException
-                ' The code is checked together with the user name and the module, routine and
-                ' class of the refused procedure.
-                If SecurityManager.AllowSecurityAccess(strUserName, .ModuleName, .RoutineName, .ClassName, strValidationCode) Then
-                    MsgBox("Access has been granted")
-                Else
-                    MsgBox("Authorization code was not accepted. Please ensure it was copied and pasted correctly" & _
-                           " and is used for the procedure it was requested for. Codes are only good for the routine in which they were requested.", _
-                           MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "Authorization Denied")
-                End If
-            End With
+            ' The code is checked together with the user name and the module, routine and
+            ' class of the refused procedure.
+            If SecurityManager.AllowSecurityAccess(strUserName, ModuleName, RoutineName, ClassName, strValidationCode) Then
+                MsgBox("Access has been granted")
+            Else
+                MsgBox("Authorization code was not accepted. Please ensure it was copied and pasted correctly" & _
+                       " and is used for the procedure it was requested for. Codes are only good for the routine in which they were requested.", _
+                       MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "Authorization Denied")
+            End If
         End If
 
     End Sub

@@ -51,7 +51,11 @@ Public Module TestSupport
                                For Each f As Form In Application.OpenForms
                                    If f.Visible AndAlso Matches(f) Then
                                        t.Stop()
-                                       Handle(f)
+                                       Try
+                                           Handle(f)
+                                       Catch ex As Exception
+                                           Console.WriteLine(ex)
+                                       End Try
                                        If Not f.IsDisposed AndAlso f.Visible Then f.Close()
                                        Exit For
                                    End If
@@ -59,6 +63,28 @@ Public Module TestSupport
                            End Sub
         t.Start()
         Return t
+    End Function
+
+    Public Function IsMessageBox(ByVal f As Form) As Boolean
+        Return f.GetType.Name = "MessageBoxForm"
+    End Function
+
+    ''' <summary>
+    ''' The text of a message box, as Mono's MessageBoxForm keeps it.
+    ''' </summary>
+    Public Function MessageText(ByVal f As Form) As String
+        Return Field(Of String)(f, "msgbox_text")
+    End Function
+
+    ''' <summary>
+    ''' Answers the InputBox titled Title with Answer.
+    ''' </summary>
+    Public Function AnswerInputBox(ByVal Title As String, ByVal Answer As String) As Timer
+        Return OnDialog(Function(f) f.Text = Title,
+                        Sub(f)
+                            f.Controls.OfType(Of TextBox).First.Text = Answer
+                            f.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                        End Sub)
     End Function
 
     Public Function Find(Of T As Control)(ByVal Parent As Control, ByVal Name As String) As T

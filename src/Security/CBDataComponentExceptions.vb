@@ -168,7 +168,7 @@ Namespace Security
         _LineNumber = sf.GetFileLineNumber
       End If
 
-      _SupportInformation = SupportInformation
+      _SupportInformation = SecurityManager.CodeModules.SupportInformation
     End Sub
 
     ''' <summary>
