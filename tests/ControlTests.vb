@@ -1,4 +1,3 @@
-Imports System.ComponentModel
 Imports System.Drawing.Design
 Imports System.Windows.Forms.Design
 Imports ZenriNix
@@ -34,6 +33,7 @@ Public Class ControlTests
             Assert.Equal(Active, Shown(Label))
         End Using
     End Sub
+
     Private Shared Function Painted(ByVal Target As Control) As Bitmap
         Dim Canvas As New Bitmap(Target.Width, Target.Height)
         Using g As Graphics = Graphics.FromImage(Canvas)
