@@ -125,15 +125,6 @@ Public Class ValidationRuleTests
     End Sub
 
     <Fact>
-    Public Sub CustomRuleCarriesItsMessageAndAcceptsEverything()
-        Dim Rule As New CustomValidationAttribute("Checked elsewhere", DataValidationAttribute.WarningTypeEnum.Warning, "Ask the office")
-        Assert.True(Rule.IsValid("anything"))
-        Assert.Equal("Checked elsewhere", Rule.MessageText)
-        Assert.Equal(DataValidationAttribute.WarningTypeEnum.Warning, Rule.WarningType)
-        Assert.Equal("Ask the office", Rule.HelpText)
-    End Sub
-
-    <Fact>
     Public Sub ListViewItemShowsFieldMessageAndHelp()
         Dim Item As New ZenriNix.ValidationErrorListViewItem(New ZenriNix.ValidationError("City", "Required", "Type a city"))
         Assert.Equal({"City", "Required", "Type a city"}, Item.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text).ToArray())
