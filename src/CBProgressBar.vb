@@ -336,12 +336,15 @@ Public Class CBProgressBar
         Dim R As New Rectangle(0, 0, Me.Width, Me.Height)
         Dim P As New Pen(Me.BorderColor)
 
-        ' The filled part is drawn only when Value is positive. Its width is the control width
-        ' scaled by Percent: width 212 at 0.5 gives 106 pixels.
-        If Me.Value > 0 Then
+        ' The filled part is drawn only when it is at least one pixel wide, because the gradient
+        ' brush cannot take an empty rectangle. Its width is the control width scaled by Percent:
+        ' width 212 at 0.5 gives 106 pixels. An empty range (MinValue = MaxValue) has no Percent
+        ' and no fill.
+        Dim DPercent As Double = Me.Percent
+        If Double.IsNaN(DPercent) Then DPercent = 0
+        R = New Rectangle(0, 0, CInt(Me.Width * DPercent), Me.Height)
+        If R.Width > 0 Then
 
-            Dim DPercent As Double = Me.Percent
-            R = New Rectangle(0, 0, CInt(Me.Width * DPercent), Me.Height)
             ' The gradient runs from TopColor at the top to BottomColor at the bottom of the
             ' filled rectangle.
             B = New LinearGradientBrush(R, _TopColor, _BottomColor, LinearGradientMode.Vertical)

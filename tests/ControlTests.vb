@@ -110,6 +110,13 @@ Public Class ControlTests
             Bar.TextAlign = CBProgressBar.TextAlignEnum.Right
             Text = Columns(Painted(Bar), IsRed)
             Assert.True(Text.Min > 100)
+
+            Bar.TextStyle = CBProgressBar.TextStyleEnum.None
+            Bar.MaxValue = 1000
+            Bar.Value = 1
+            Assert.Empty(Columns(Painted(Bar), Function(c) c.ToArgb = Color.Lime.ToArgb))
+            Bar.MaxValue = 0
+            Assert.Empty(Columns(Painted(Bar), Function(c) c.ToArgb = Color.Lime.ToArgb))
         End Using
     End Sub
 
