@@ -342,7 +342,7 @@ Public Class CBProgressBar
         ' and no fill.
         Dim DPercent As Double = Me.Percent
         If Double.IsNaN(DPercent) Then DPercent = 0
-        R = New Rectangle(0, 0, CInt(Me.Width * DPercent), Me.Height)
+        R.Width = CInt(Me.Width * DPercent)
         If R.Width > 0 Then
 
             ' The gradient runs from TopColor at the top to BottomColor at the bottom of the
