@@ -191,11 +191,12 @@ Public Class SecurityManagerDesigner
 
 
     ''' <summary>
-    ''' Opens the security editor modally from the design surface.
+    ''' Opens the security editor modally from the design surface, and disposes it once closed.
     ''' </summary>
     Private Sub OnEditSecurity(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim f As New frmSecurityEditor
-        f.ShowDialog()
+        Using f As New frmSecurityEditor
+            f.ShowDialog()
+        End Using
     End Sub
 
     Private Sub OnShowAbout(ByVal sender As System.Object, ByVal e As System.EventArgs)

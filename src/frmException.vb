@@ -33,8 +33,8 @@ Public Class frmException
     lblContactInfo.Text = strText
 
     ' The button starts hidden and is shown only when a support e-mail address exists, since the
-    ' request is sent to that address.
-    btnRequestAccess.Visible = _GenericException.SupportInformation.Email.Length > 0
+    ' request is sent to that address. Len counts a missing address, Nothing, as empty.
+    btnRequestAccess.Visible = Len(_GenericException.SupportInformation.Email) > 0
   End Sub
 
 #Region "Control Events"
@@ -53,11 +53,11 @@ Public Class frmException
     strText = strText & "%0AUserName: " & GetUserName()
     strText = strText & "%0A%0A(To the user: Do Not Modify this email or access may not be granted)"
 
-    ' Any failure to launch a mail handler is swallowed, so the click then has no visible effect.
+    ' When no mail handler can be started, the user is told that no request was sent.
     Try
       Process.Start(strText)
     Catch ex As Exception
-
+      MsgBox("The request could not be sent: " & ex.Message, MsgBoxStyle.Exclamation, "Request Access")
     End Try
   End Sub
 

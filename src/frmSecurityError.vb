@@ -45,8 +45,8 @@ Public Class frmSecurityError
         lblContactInfo.Text = strMessage
 
         ' The designer hides this button, so it appears only when a support e-mail address exists
-        ' for the mailto recipient.
-        btnRequestAccess.Visible = _SecurityException.SupportInformation.Email.Length > 0
+        ' for the mailto recipient. Len counts a missing address, Nothing, as empty.
+        btnRequestAccess.Visible = Len(_SecurityException.SupportInformation.Email) > 0
 
     End Sub
 
@@ -67,11 +67,12 @@ Public Class frmSecurityError
         strMailCommand = strMailCommand & "%0A%0A(To the user: Do Not Modify this email or access may not be granted)"
 
         Try
-            ' The mailto link goes to the system's default mail handler; any exception is caught
-            ' and ignored, so a failure leaves the dialog unchanged.
+            ' The mailto link goes to the system's default mail handler; when none can be started,
+            ' the user is told that no request was sent.
             Process.Start(strMailCommand)
             Return
         Catch ex
+            MsgBox("The request could not be sent: " & ex.Message, MsgBoxStyle.Exclamation, "Request Access")
             Return
         End Try
     End Sub

@@ -23,6 +23,13 @@ Public Class CodeModulesTests
                 Assert.True(Routine.Roles.Contains("Clerks"))
                 Assert.True(Loaded.HasPermissions("bob", "Orders", "Save", "Invoice"))
                 Assert.False(Loaded.HasPermissions("eve", "Orders", "Save", "Invoice"))
+
+                IO.File.WriteAllText(SecurityFile, "<Security Strict=""False"" PassKey=""K""><Role Name=""Clerks"" /></Security>")
+                Dim Said As String = Nothing
+                OnDialog(AddressOf IsMessageBox, Sub(d) Said = MessageText(d))
+                Dim Broken As New CodeModules
+                Assert.NotNull(Said)
+                Assert.False(Broken.HasPermissions("bob", "Orders", "Save", "Invoice"))
             End Sub)
     End Sub
 

@@ -30,7 +30,9 @@ Public Class SecurityTests
                      Sub(f)
                          Seen = Texts(f, "txtModule", "txtRoutine", "txtClass", "lblContactInfo")
                          CanRequest = Find(Of Button)(f, "btnRequestAccess").Visible
+                         Dim NoMail As Timer = OnDialog(AddressOf IsMessageBox, Sub(d) d.Close())
                          Find(Of Button)(f, "btnRequestAccess").PerformClick()
+                         NoMail.Stop()
                      End Sub)
             Assert.False(SecurityManager.CheckSecurity("eve", "Invoice"))
             Assert.Equal({"SecurityTests", "CheckSecurityAllowsOrShowsAccessDenied", "Invoice", Denied}, Seen)
@@ -69,7 +71,7 @@ Public Class SecurityTests
         WithSecurityFileRestored(
             Sub()
                 Dim Code As String = SecurityManager.GetPasswordHash(SecurityManager.BuildPassKey(Environment.UserName, "Orders", "Ship", "Parcel"))
-                Dim Support As New CodeModules.SupportStructure With {.Contact = "Ann", .Email = "", .Phone = "100"}
+                Dim Support As New CodeModules.SupportStructure With {.Contact = "Ann", .Phone = "100"}
                 Dim Seen As String() = Nothing, CanRequest As Boolean = True, Said As String = Nothing
                 OnDialog(Function(f) TypeOf f Is frmSecurityError,
                          Sub(f)

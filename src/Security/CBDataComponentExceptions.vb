@@ -143,7 +143,7 @@ Namespace Security
       Dim x As Boolean = False
 
       '' Walk through each frame until we find one with a valid line number
-      For Each sf In s.GetFrames()
+      For Each sf In If(s.GetFrames(), New StackFrame() {})
         If sf.GetFileLineNumber() > 0 Then
           ' DeclaringType.Name is the bare class name, without its namespace.
           _ModuleName = sf.GetMethod().DeclaringType.Name
@@ -158,8 +158,9 @@ Namespace Security
         End If
       Next
 
-      '' Even though the first frame usually returns 0, we will use it if we have no valid data
-      If x = False Then
+      '' Even though the first frame usually returns 0, we will use it if we have no valid data;
+      '' an exception that was never thrown has no frame, and its location stays empty
+      If x = False AndAlso s.FrameCount > 0 Then
         sf = s.GetFrame(0)
         _ModuleName = sf.GetMethod().DeclaringType.Name
         _RoutineName = sf.GetMethod().Name

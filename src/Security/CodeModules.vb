@@ -112,10 +112,15 @@ Namespace Security
     End Property
 
     Public Sub New()
+      Dim Loaded As Boolean = False
       Try
         Me.LoadPermissions()
+        Loaded = True
         Me.SavePermissions()
       Catch ex As Exception
+        ' A security file that cannot be read opens nothing: Strict then refuses every routine
+        ' that is not listed. A file that was read but cannot be saved keeps its own Strict.
+        If Not Loaded Then Me.Strict = True
         MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Loading Security File (CodeModules::New")
       End Try
     End Sub
