@@ -31,14 +31,18 @@ Public Class BoundPictureBox
             ' could trigger a reload of the image in some cases
             If value Is Me.ErrorImage Then Exit Property
             ' A Static local keeps its value between calls on this instance, so a nested set that
-            ' happens while WriteValue runs only assigns the image.
+            ' happens while WriteValue runs only assigns the image; it is cleared even when
+            ' WriteValue throws.
             Static IsReentrant As Boolean = False
             If Not IsReentrant Then
                 IsReentrant = True
-                If DataBindings.Count > 0 Then
-                    DataBindings.Item(0).WriteValue()
-                End If
-                IsReentrant = False
+                Try
+                    If DataBindings.Count > 0 Then
+                        DataBindings.Item(0).WriteValue()
+                    End If
+                Finally
+                    IsReentrant = False
+                End Try
             End If
         End Set
     End Property

@@ -69,8 +69,8 @@ Public Class DataComboBox
     Private Sub UpdateBoundObject()
         ' Uses only the first binding. The property named by ObjectField is looked up on the
         ' runtime type of Binding.DataSource itself and set to SelectedItem. Any failure, such as
-        ' a missing property or a mismatched type, is caught and its message is written to the
-        ' console.
+        ' a missing property or a mismatched type, is written to the console and thrown on to the
+        ' caller, since the object was not updated.
         If Me._ObjectField.Length > 0 And Me.DataBindings.Count > 0 Then
             Dim Binding As Binding = Me.DataBindings.Item(0)
             Dim DefaultValue As Object = SelectedItem
@@ -84,6 +84,7 @@ Public Class DataComboBox
                 End With
             Catch ex As Exception
                 Console.Write(ex.Message)
+                Throw
             End Try
             ' Clear the Memory of the Method Local Variables
             BindingSource = Nothing

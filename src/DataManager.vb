@@ -212,11 +212,13 @@ Public Class DataManager
             _WarnProvider.Icon = My.Resources.WarningSmall
             'Remove current bindings
             RemoveBindings()
+            ' The old object is no longer watched, so it neither raises DataChanged nor keeps this
+            ' manager alive; this also keeps a reassignment of the same object from subscribing
+            ' twice.
+            If _INotifyPropertyChangedObject IsNot Nothing Then RemoveHandler _INotifyPropertyChangedObject.PropertyChanged, AddressOf DMBindableObjectPropertyChanged
             _INotifyPropertyChangedObject = Value
             If (Not _INotifyPropertyChangedObject Is Nothing) Then
                 'Watch for changes
-                RemoveHandler _INotifyPropertyChangedObject.PropertyChanged, AddressOf DMBindableObjectPropertyChanged
-                ' Removing first keeps a reassignment of the same object from subscribing twice.
                 AddHandler _INotifyPropertyChangedObject.PropertyChanged, AddressOf DMBindableObjectPropertyChanged
                 ' Handlers must add their bindings here, because AddBinding binds to the object
                 ' already stored in the field above.
@@ -238,12 +240,14 @@ Public Class DataManager
     End Property
 
     ''' <summary>
-    ''' Clears every binding on the tracked controls and forgets them, so a later AddBinding for the
-    ''' same control does not hit a duplicate key in the Hashtable.
+    ''' Clears every binding on the tracked controls and stops validating them when they are left,
+    ''' then forgets them, so a later AddBinding for the same control does not hit a duplicate key
+    ''' in the Hashtable. The label controls keep their own bindings.
     ''' </summary>
     Private Sub RemoveBindings()
-        For Each Ctl As Control In _ControlHash.Values
+        For Each Ctl As Control In _ControlHash.Keys
             Ctl.DataBindings.Clear()
+            RemoveHandler Ctl.Validated, AddressOf Control_Validating
         Next
         _ControlHash.Clear()
     End Sub
@@ -351,11 +355,12 @@ Public Class DataManager
     End Sub
 
     ''' <summary>
-    ''' After this the control is left out of GetValidationErrors and ForceRevalidation; removing a
-    ''' control that is not tracked does nothing.
+    ''' After this the control is left out of GetValidationErrors and ForceRevalidation, and is no
+    ''' longer validated when it is left; removing a control that is not tracked does nothing.
     ''' </summary>
     Public Sub RemoveBinding(Control As Control)
         Control.DataBindings.Clear()
+        RemoveHandler Control.Validated, AddressOf Control_Validating
         _ControlHash.Remove(Control)
     End Sub
 
@@ -466,14 +471,15 @@ Public Class DataManager
             ' Walks every segment but the last, replacing DataObject and DataType with the nested
             ' object. Example: Address.City splits into Address and City; the loop runs once for i
             ' = 0, reading Address from the bound object, and City is then looked up on that
-            ' address object.
+            ' address object. A nested object that is Nothing is left Nothing and its declared type
+            ' is used, so its fields validate as empty.
             If sNames.Length > 1 Then
                 Dim i As Integer
                 For i = 0 To sNames.Length - 2
                     sPropertyName = sNames(i)
                     DataProperty = DataType.GetProperty(sPropertyName)
-                    DataObject = DataProperty.GetValue(DataObject, Nothing)
-                    DataType = DataObject.GetType
+                    If DataObject IsNot Nothing Then DataObject = DataProperty.GetValue(DataObject, Nothing)
+                    DataType = If(DataObject Is Nothing, DataProperty.PropertyType, DataObject.GetType)
                 Next
             End If
 
@@ -491,7 +497,7 @@ Public Class DataManager
                     'Property has at least one validaiton rule and should be scrutinized really close like.
                     For Each oDataValidationAttribute In oDataValidationAttributes
                         'Evaluate the current property value against the current DVA instance
-                        sValue = DataProperty.GetValue(DataObject, Nothing)?.ToString
+                        sValue = If(DataObject Is Nothing, Nothing, DataProperty.GetValue(DataObject, Nothing)?.ToString)
 
                         If sValue Is Nothing Then
                             sValue = String.Empty
@@ -607,11 +613,10 @@ Public Class DataManager
             Try
                 ByteArray = CType(e.Value, Byte())
                 If ByteArray IsNot Nothing AndAlso ByteArray.Length > 10 Then
+                    ' The stream stays open: the image reads from it for as long as the image lives.
                     Dim byteStream As New MemoryStream(ByteArray)
                     Dim retVal As Image = Image.FromStream(byteStream)
                     e.Value = retVal
-                    byteStream.Close()
-                    byteStream.Dispose()
                 Else
                     _IsUnavailableImage = True
                     RaiseEvent PictureNotFound(Me, DefaultImage)
@@ -648,7 +653,7 @@ Public Class DataManager
                     Dim mstream As New MemoryStream()
                     Dim curimage As Image = CType(e.Value, Image)
                     curimage.Save(mstream, curimage.RawFormat)
-                    e.Value = mstream.GetBuffer()
+                    e.Value = mstream.ToArray()
                 Catch exception As Exception
                     Console.WriteLine(exception.Message)
                 End Try

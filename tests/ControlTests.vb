@@ -175,6 +175,9 @@ Public Class ControlTests
             Raise(Combo, "OnKeyUp", New KeyEventArgs(Keys.Delete))
             Assert.Same(Areas(1), Data.MainRegion)
             Assert.Equal(1, Combo.SelectedIndex)
+
+            Combo.ObjectField = "Photo"
+            Assert.Throws(Of Reflection.TargetInvocationException)(Sub() Raise(Combo, "OnSelectionChangeCommitted", EventArgs.Empty))
         End Using
     End Sub
 

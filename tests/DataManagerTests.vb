@@ -99,9 +99,12 @@ Public Class DataManagerTests
 
         Data.Address.City = ""
         Assert.Equal({"Address.City"}, Fields(Manager.GetValidationErrors()))
+        Data.Address = Nothing
+        Assert.Equal({"Address.City"}, Fields(Manager.GetValidationErrors()))
         Manager.RemoveBinding(txtCity)
         Assert.Equal(0, txtCity.DataBindings.Count)
         Assert.Empty(Manager.GetValidationErrors())
+        Leave(txtCity, "Rome")
 
         Manager.DMBindableObject = New Customer With {.Name = "Cy"}
         Assert.Equal("Cy", txtName.Text)

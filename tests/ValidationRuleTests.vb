@@ -61,6 +61,7 @@ Public Class ValidationRuleTests
         Rule = New NumericValidationAttribute(Numeric.NumericGreaterThan, FromValue:=5)
         Assert.False(Rule.IsValid("5"))
         Assert.True(Rule.IsValid("5.1"))
+        Assert.True(Rule.IsValid("1,000"))
         Assert.Equal("This field must be greater than 5", Rule.MessageText)
 
         Rule = New NumericValidationAttribute(Numeric.NumericBetween, FromValue:=1, ToValue:=10)
@@ -91,7 +92,7 @@ Public Class ValidationRuleTests
         Assert.True(Rule.IsValid("1/2/2020"))
         Assert.Equal("This field must be greater than 1/1/2020", Rule.MessageText)
 
-        Rule = New DateValidationAttribute(DateRule.DateLessThan, FromValue:="1/1/2020")
+        Rule = New DateValidationAttribute(DateRule.DateLessThan, ToValue:="1/1/2020")
         Assert.False(Rule.IsValid("1/1/2020"))
         Assert.True(Rule.IsValid("12/31/2019"))
         Assert.Equal("This field must be less than 1/1/2020", Rule.MessageText)
@@ -106,7 +107,7 @@ Public Class ValidationRuleTests
         Assert.False(Rule.IsValid("12/31/2019"))
         Assert.Equal("This field must be greater than or equal to 1/1/2020", Rule.MessageText)
 
-        Rule = New DateValidationAttribute(DateRule.DateLessThanEqualTo, FromValue:="1/1/2020")
+        Rule = New DateValidationAttribute(DateRule.DateLessThanEqualTo, ToValue:="1/1/2020")
         Assert.True(Rule.IsValid("1/1/2020"))
         Assert.False(Rule.IsValid("1/2/2020"))
         Assert.Equal("This field must be less than or equal to 1/1/2020", Rule.MessageText)
@@ -121,6 +122,10 @@ Public Class ValidationRuleTests
 
         Rule = New DateValidationAttribute(DateRule.DateBetween Or DateRule.ToValueNow, FromValue:="1/1/2000", ToValue:="1/1/2001")
         Assert.True(Rule.IsValid(Today))
+        Assert.False(Rule.IsValid(Now.AddDays(1).ToShortDateString))
+
+        Rule = New DateValidationAttribute(DateRule.DateLessThanEqualTo Or DateRule.ToValueNow)
+        Assert.True(Rule.IsValid("1/1/2020"))
         Assert.False(Rule.IsValid(Now.AddDays(1).ToShortDateString))
     End Sub
 

@@ -90,7 +90,7 @@ Namespace Attributes.Validation
             ' A date or blank value returns True here, before any range flag below is looked at.
             ' Otherwise the message stays set and the later flags are tried.
             If (_ValidationType And ValidationTypeEnum.DateAllowNull) = ValidationTypeEnum.DateAllowNull Then
-                MessageText = "This field must be a date or empty"
+                MessageText = If(_MessageText = "", "This field must be a date or empty", _MessageText)
                 If FieldIsDate Or FieldValue.Trim.Length = 0 Then
                     Return True
                 End If
@@ -99,32 +99,32 @@ Namespace Attributes.Validation
             ' Returns at once whether the text is a date, so no range flag after this one is
             ' checked when DateNotNull is set.
             If (_ValidationType And ValidationTypeEnum.DateNotNull) = ValidationTypeEnum.DateNotNull Then
-                MessageText = "This field requires a valid date"
+                MessageText = If(_MessageText = "", "This field requires a valid date", _MessageText)
                 Return FieldIsDate
             End If
             ' The value must be strictly after FromValue: with FromValue 1/1/2020, the value
             ' 1/1/2020 fails and 1/2/2020 passes. Text that is not a date skips the return and
             ' moves on to the next flag.
             If (_ValidationType And ValidationTypeEnum.DateGreaterThan) = ValidationTypeEnum.DateGreaterThan Then
-                MessageText = String.Format("This field must be greater than {0}", _FromValue.ToShortDateString)
+                MessageText = If(_MessageText = "", String.Format("This field must be greater than {0}", _FromValue.ToShortDateString), _MessageText)
                 If FieldIsDate Then
                     Return CDate(FieldValue) > FromValue
                 End If
 
             End If
 
-            ' The value must be strictly before FromValue, as DateGreaterThan is strictly after it.
+            ' The value must be strictly before ToValue, the upper bound that ToValueNow sets.
             If (_ValidationType And ValidationTypeEnum.DateLessThan) = ValidationTypeEnum.DateLessThan Then
-                MessageText = String.Format("This field must be less than {0}", _FromValue.ToShortDateString)
+                MessageText = If(_MessageText = "", String.Format("This field must be less than {0}", _ToValue.ToShortDateString), _MessageText)
                 If FieldIsDate Then
-                    Return CDate(FieldValue) < FromValue
+                    Return CDate(FieldValue) < ToValue
                 End If
 
             End If
 
             ' Both bounds are inclusive: with 1/1/2020 and 12/31/2020, either end date passes.
             If (_ValidationType And ValidationTypeEnum.DateBetween) = ValidationTypeEnum.DateBetween Then
-                MessageText = String.Format("The range of values for this field are between {0} and {1}", _FromValue.ToShortDateString, _ToValue.ToShortDateString)
+                MessageText = If(_MessageText = "", String.Format("The range of values for this field are between {0} and {1}", _FromValue.ToShortDateString, _ToValue.ToShortDateString), _MessageText)
                 If FieldIsDate Then
                     Return CDate(FieldValue) >= _FromValue And CDate(FieldValue) <= _ToValue
                 End If
@@ -132,7 +132,7 @@ Namespace Attributes.Validation
 
             ' Works like DateGreaterThan but also accepts a value equal to FromValue.
             If (_ValidationType And ValidationTypeEnum.DateGreaterThanEqualTo) = ValidationTypeEnum.DateGreaterThanEqualTo Then
-                MessageText = String.Format("This field must be greater than or equal to {0}", _FromValue.ToShortDateString)
+                MessageText = If(_MessageText = "", String.Format("This field must be greater than or equal to {0}", _FromValue.ToShortDateString), _MessageText)
                 If FieldIsDate Then
                     Return CDate(FieldValue) >= FromValue
                 End If
@@ -142,9 +142,9 @@ Namespace Attributes.Validation
             ' When no flag returns, including when the text is not a date here, the function ends
             ' without a Return and yields False, the Boolean default.
             If (_ValidationType And ValidationTypeEnum.DateLessThanEqualTo) = ValidationTypeEnum.DateLessThanEqualTo Then
-                MessageText = String.Format("This field must be less than or equal to {0}", _FromValue.ToShortDateString)
+                MessageText = If(_MessageText = "", String.Format("This field must be less than or equal to {0}", _ToValue.ToShortDateString), _MessageText)
                 If FieldIsDate Then
-                    Return CDate(FieldValue) <= FromValue
+                    Return CDate(FieldValue) <= ToValue
                 End If
 
             End If

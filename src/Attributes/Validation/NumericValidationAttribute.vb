@@ -79,9 +79,10 @@ Namespace Attributes.Validation
             End If
 
             ' Text that IsNumeric rejects skips the Select and reaches the end of the function,
-            ' which yields the Boolean default, False.
+            ' which yields the Boolean default, False. CDbl reads the whole text as IsNumeric does,
+            ' thousands separators included.
             If IsNumeric(FieldValue) Then
-                Dim FieldNumeric As Double = Val(FieldValue)
+                Dim FieldNumeric As Double = CDbl(FieldValue)
                 Select Case _ValidationType
                     Case ValidationTypeEnum.Numeric
                         Return True

@@ -104,8 +104,8 @@ Namespace Attributes.Validation
             Dim Valid As Boolean = True
             GenericMessage = MessageText.Trim.Length = 0
 
-            ' Runs before the AllowNull check. A blank value that fails the mask still has its
-            ' message appended, yet AllowNull then returns True for it.
+            ' Runs before the AllowNull check. A blank value that fails the mask has its message
+            ' appended, and AllowNull then drops that message again as it returns True.
             If (ValidationType And ValidationTypeEnum.CustomMask) = ValidationTypeEnum.CustomMask Then
                 If Not FieldValue Like CustomMask Then
                     If GenericMessage Then
@@ -123,6 +123,7 @@ Namespace Attributes.Validation
                 ' Blank means nothing is left after Trim, so all-space text counts as empty and
                 ' skips every later check.
                 If FieldValue.Trim.Length = 0 Then
+                    If GenericMessage Then MessageText = String.Empty
                     Return True
                 End If
             End If
