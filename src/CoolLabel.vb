@@ -138,10 +138,11 @@ Public Class CoolLabel
 #Region " New "
     ''' <summary>
     ''' No related control is set yet, so this attaches nothing; hookup happens when RelatedControl
-    ''' is assigned.
+    ''' is assigned. The normal colour pair is shown from the start.
     ''' </summary>
     Public Sub New()
         Me.AddEventHandlers()
+        Me.SetColors()
     End Sub
 #End Region
 
@@ -225,8 +226,14 @@ Public Class CoolLabel
             Return _RelatedControl
         End Get
         Set(ByVal value As Control)
-            ' Each assignment attaches focus and hover handlers to the new control through
-            ' AddEventHandlers.
+            ' Each assignment detaches the handlers from the old control and attaches focus and
+            ' hover handlers to the new control through AddEventHandlers.
+            If _RelatedControl IsNot Nothing Then
+                RemoveHandler _RelatedControl.Enter, AddressOf Me.RelatedControl_Enter
+                RemoveHandler _RelatedControl.Leave, AddressOf Me.RelatedControl_Leave
+                RemoveHandler _RelatedControl.MouseEnter, AddressOf Me.CoolLabel_MouseEnter
+                RemoveHandler _RelatedControl.MouseLeave, AddressOf Me.CoolLabel_MouseLeave
+            End If
             _RelatedControl = value
             Me.AddEventHandlers()
         End Set

@@ -77,7 +77,9 @@ Public Class SkinLabel
         R2 = New Rectangle(Me.Width - 30, 0, 30, 24)
         Lab.DrawImage(SkinImage, R2, R1, GraphicsUnit.Pixel)
 
-        ' Pressed uses white text; normal and hover use black.
+        ' Pressed uses white text; normal and hover use black. Each state makes a new brush, so the
+        ' first one is disposed here.
+        SolidBrush.Dispose()
         Select Case _ButtonState
             Case ButtonStateEnum.Hover
                 SolidBrush = New SolidBrush(Color.Black)
