@@ -247,7 +247,7 @@ Public Class DataManager
     Private Sub RemoveBindings()
         For Each Ctl As Control In _ControlHash.Keys
             Ctl.DataBindings.Clear()
-            RemoveHandler Ctl.Validated, AddressOf Control_Validating
+            RemoveHandler Ctl.Validated, AddressOf Control_Validated
         Next
         _ControlHash.Clear()
     End Sub
@@ -341,7 +341,7 @@ Public Class DataManager
 
         ' Validation runs on Validated, which fires after focus leaves the control and its own
         ' Validating succeeded; the returned errors are discarded and only the icons change.
-        AddHandler Control.Validated, AddressOf Control_Validating
+        AddHandler Control.Validated, AddressOf Control_Validated
 
         'Add an entry to the HashTable for the Error Provider
         If Not LabelControl Is Nothing Then
@@ -360,7 +360,7 @@ Public Class DataManager
     ''' </summary>
     Public Sub RemoveBinding(Control As Control)
         Control.DataBindings.Clear()
-        RemoveHandler Control.Validated, AddressOf Control_Validating
+        RemoveHandler Control.Validated, AddressOf Control_Validated
         _ControlHash.Remove(Control)
     End Sub
 
@@ -590,7 +590,7 @@ Public Class DataManager
     ''' Handler for the Validated event attached in AddBinding; Sender is the bound control itself,
     ''' so its own rules run and its icons refresh.
     ''' </summary>
-    Private Sub Control_Validating(Sender As Object, e As EventArgs)
+    Private Sub Control_Validated(Sender As Object, e As EventArgs)
         ValidateControl(Sender)
     End Sub
 

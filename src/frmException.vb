@@ -13,7 +13,7 @@ Public Class frmException
     _GenericException = ex
   End Sub
 
-  Private Sub frmError_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+  Private Sub frmException_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
     Dim strText As String = _GenericException.Message
     Dim sp As CodeModules.SupportStructure
 

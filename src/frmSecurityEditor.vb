@@ -16,14 +16,14 @@ Public Class frmSecurityEditor
 
     End Sub
 
-    Private Sub lstGroups_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstRoles.SelectedIndexChanged
+    Private Sub lstRoles_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstRoles.SelectedIndexChanged
 
         ' When nothing is selected, for example because the role list is empty, lstUsers keeps its
         ' previous data source.
         If IsNothing(lstRoles.SelectedItem) = False Then
-            Dim Group As Security.Role = lstRoles.SelectedItem
+            Dim Role As Security.Role = lstRoles.SelectedItem
             ' Each selection change rebinds lstUsers, so it shows only the selected role's users.
-            lstUsers.DataSource = Group.Users
+            lstUsers.DataSource = Role.Users
         End If
 
     End Sub
