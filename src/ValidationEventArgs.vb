@@ -76,9 +76,9 @@ Public Class CustomValidationEventArgs
   ''' </summary>
   Private _DataSource As Object = Nothing
   ''' <summary>
-  ''' Backs the OverRideOtherValidation property despite the different name; it starts False.
+  ''' Backs the OverRideOtherValidation property; it starts False.
   ''' </summary>
-  Private _OverRideAllValidation As Boolean = False
+  Private _OverRideOtherValidation As Boolean = False
 
   ''' <summary>
   ''' Create a event argument
@@ -163,11 +163,10 @@ Public Class CustomValidationEventArgs
   ''' </summary>
   Public Property OverRideOtherValidation() As Boolean
     Get
-      ' Reads the same flag that the setter below writes.
-      Return _OverRideAllValidation
+      Return _OverRideOtherValidation
     End Get
     Set(ByVal value As Boolean)
-      _OverRideAllValidation = value
+      _OverRideOtherValidation = value
     End Set
   End Property
 

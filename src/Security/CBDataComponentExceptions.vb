@@ -139,11 +139,11 @@ Namespace Security
       Dim sf As StackFrame
       ' Passing True asks for file and line information; line numbers are only available when
       ' debug symbols are present, otherwise every frame reports 0.
-      Dim s As New StackTrace(ex, True)
-      Dim x As Boolean = False
+      Dim ExceptionTrace As New StackTrace(ex, True)
+      Dim FoundFrame As Boolean = False
 
       '' Walk through each frame until we find one with a valid line number
-      For Each sf In If(s.GetFrames(), New StackFrame() {})
+      For Each sf In If(ExceptionTrace.GetFrames(), New StackFrame() {})
         If sf.GetFileLineNumber() > 0 Then
           ' DeclaringType.Name is the bare class name, without its namespace.
           _ModuleName = sf.GetMethod().DeclaringType.Name
@@ -153,15 +153,15 @@ Namespace Security
           _LineNumber = sf.GetFileLineNumber
 
           '' we found a valid frame, so we dont need to process any further
-          x = True
+          FoundFrame = True
           Exit For
         End If
       Next
 
       '' Even though the first frame usually returns 0, we will use it if we have no valid data;
       '' an exception that was never thrown has no frame, and its location stays empty
-      If x = False AndAlso s.FrameCount > 0 Then
-        sf = s.GetFrame(0)
+      If FoundFrame = False AndAlso ExceptionTrace.FrameCount > 0 Then
+        sf = ExceptionTrace.GetFrame(0)
         _ModuleName = sf.GetMethod().DeclaringType.Name
         _RoutineName = sf.GetMethod().Name
 

@@ -295,12 +295,12 @@ Namespace Security
 
     Public Function HasPermissions(ByVal UserName As String, ByVal ModuleName As String, ByVal RoutineName As String, ByVal ClassName As String) As Boolean
 
-      Dim CodeModuleKey As String = Routine.BuildKey(RoutineName, ClassName)
+      Dim RoutineKey As String = Routine.BuildKey(RoutineName, ClassName)
 
       If Me.Contains(ModuleName) Then
         Dim CodeModule As CodeModule = Me.Item(ModuleName)
-        If CodeModule.Routines.Contains(CodeModuleKey) Then
-          Dim Routine As Routine = CodeModule.Routines(CodeModuleKey)
+        If CodeModule.Routines.Contains(RoutineKey) Then
+          Dim Routine As Routine = CodeModule.Routines(RoutineKey)
           For Each Role As Role In Routine.Roles
             If Role.Users.Contains(UserName) Then
               Return True
