@@ -145,7 +145,7 @@ Public Class CBProgressBar
             ' Returns a fraction from 0.0 to 1.0, not 0 to 100. With range 20 to 120 and value 70,
             ' this gives 50 / 100 = 0.5, which both the fill width and the Value text style use.
             Dim DRange As Integer = _MaxValue - _MinValue
-            Return CType(Me.CalcValue, Double) / CType(DRange, Double)
+            Return Me.CalcValue / DRange
         End Get
     End Property
 

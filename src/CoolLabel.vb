@@ -72,9 +72,6 @@ Public Class CoolLabelDesigner
                     .BackColorActive = CurrentLabel.BackColorActive
                     .ForeColorActive = CurrentLabel.ForeColorActive
 
-                    .BackColor = CurrentLabel.BackColor
-                    .ForeColor = CurrentLabel.ForeColor
-
                     .BackColorHover = CurrentLabel.BackColorHover
                     .ForeColorHover = CurrentLabel.ForeColorHover
 

@@ -73,7 +73,6 @@ Public Class DataComboBox
         ' caller, since the object was not updated.
         If Me._ObjectField.Length > 0 And Me.DataBindings.Count > 0 Then
             Dim Binding As Binding = Me.DataBindings.Item(0)
-            Dim DefaultValue As Object = SelectedItem
             Dim BindingSource As Object = Binding.DataSource
             Dim ObjectType As Type = BindingSource.GetType
             Try
@@ -86,10 +85,6 @@ Public Class DataComboBox
                 Console.Write(ex.Message)
                 Throw
             End Try
-            ' Clear the Memory of the Method Local Variables
-            BindingSource = Nothing
-            DefaultValue = Nothing
-            Binding = Nothing
         End If
     End Sub
 

@@ -435,7 +435,6 @@ Public Class DataManager
         Dim sValue As String
         Dim oValidationError As ValidationError = Nothing
         Dim oValidationErrors As New ValidationErrors
-        Dim bFoundValidationException As Boolean = False
 
         'Get the label for the control we use for
         'ShowMessageBox events and may use for the Error Providers
@@ -605,8 +604,7 @@ Public Class DataManager
     ''' </summary>
     Public Sub FormatAsImage(sender As Object, e As ConvertEventArgs)
         'cast e.Value to your desired type
-        Dim emptybyte = New Byte(0) {0}
-        Dim ByteArray() As Byte = emptybyte
+        Dim ByteArray() As Byte
         Dim DefaultImage As Image = Nothing
 
         If e.DesiredType Is GetType(System.Drawing.Image) Then
@@ -615,8 +613,7 @@ Public Class DataManager
                 If ByteArray IsNot Nothing AndAlso ByteArray.Length > 10 Then
                     ' The stream stays open: the image reads from it for as long as the image lives.
                     Dim byteStream As New MemoryStream(ByteArray)
-                    Dim retVal As Image = Image.FromStream(byteStream)
-                    e.Value = retVal
+                    e.Value = Image.FromStream(byteStream)
                 Else
                     _IsUnavailableImage = True
                     RaiseEvent PictureNotFound(Me, DefaultImage)

@@ -87,16 +87,13 @@ Public Class SecurityManager
                 ByVal ClassName As String) As Boolean
 
         Dim sPasskey As String = Nothing
-        Dim sHashCode As String = Nothing
         Dim bKeyIsValid As Boolean
 
         Try
             'Determine the pre-hashed value
             sPasskey = BuildPassKey(UserName, ModuleName, RoutineName, ClassName)
 
-            'Get the actual Hash (one way) from that passKey (two way) 
-            'and verify the offered hash against the passKey
-            sHashCode = GetPasswordHash(sPasskey)
+            'Verify the offered hash (one way) against the passKey (two way)
             bKeyIsValid = VerifyPasswordHash(sPasskey, UserHash)
 
         Catch ex As Exception
@@ -113,10 +110,7 @@ Public Class SecurityManager
     ''' routine Save, class Invoice gives K:ann:Orders:Save:Invoice.
     ''' </summary>
     Public Shared Function BuildPassKey(ByVal UserName As String, ByVal ModuleName As String, ByVal RoutineName As String, ByVal ClassName As String) As String
-        Dim sPassKey As String
-
-        sPassKey = CodeModules.PassKey & ":" & UserName & ":" & ModuleName & ":" & RoutineName & ":" & ClassName
-        Return sPassKey
+        Return CodeModules.PassKey & ":" & UserName & ":" & ModuleName & ":" & RoutineName & ":" & ClassName
     End Function
 
 

@@ -52,7 +52,6 @@ Public Class frmSecurityError
 
     Private Sub btnRequestAccess_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRequestAccess.Click
         Dim strMailCommand As String
-        Dim ex As System.Exception
 
         ' %0A is an encoded line feed in the mailto body, so for module Sales the body gains a
         ' blank line and then "Module: Sales" on its own line.
@@ -70,10 +69,8 @@ Public Class frmSecurityError
             ' The mailto link goes to the system's default mail handler; when none can be started,
             ' the user is told that no request was sent.
             Process.Start(strMailCommand)
-            Return
-        Catch ex
+        Catch ex As Exception
             MsgBox("The request could not be sent: " & ex.Message, MsgBoxStyle.Exclamation, "Request Access")
-            Return
         End Try
     End Sub
 

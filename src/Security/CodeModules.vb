@@ -44,8 +44,7 @@ Namespace Security
     End Function
 
     Public Shared Function HashPassKey(ByVal UnEncryptedPassKey As String) As String
-      Dim EncryptedPassKey = SimpleHash.ComputeHash(UnEncryptedPassKey, "SHA1", Nothing)
-      Return EncryptedPassKey
+      Return SimpleHash.ComputeHash(UnEncryptedPassKey, "SHA1", Nothing)
     End Function
 
     Public Shared Function VerifyHashedPassKey(ByVal UnEncryptedPassKey As String, ByVal EncryptedPassKey As String) As Boolean

@@ -100,9 +100,8 @@ Namespace Attributes.Validation
             ' messages are appended only when no message was supplied. Because the appended text
             ' stays in MessageText, a later call finds it non-empty and adds nothing, so the
             ' message from the first failing call remains.
-            Dim GenericMessage As Boolean = True
+            Dim GenericMessage As Boolean = MessageText.Trim.Length = 0
             Dim Valid As Boolean = True
-            GenericMessage = MessageText.Trim.Length = 0
 
             ' Runs before the AllowNull check. A blank value that fails the mask has its message
             ' appended, and AllowNull then drops that message again as it returns True.
